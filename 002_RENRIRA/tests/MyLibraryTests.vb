@@ -29,18 +29,21 @@ Public Class MyLibraryTests
     <Fact>
     Public Sub SetTextBoxBackColorColoursTaggedFields()
         Dim form As New Form
-        Dim group As New GroupBox, panel As New Panel With {.Tag = "MANDATORY"}
-        form.Controls.AddRange({group, panel})
+        Dim group As New GroupBox, panel As New Panel With {.Tag = "MANDATORY"}, untaggedPanel As New Panel
+        form.Controls.AddRange({group, panel, untaggedPanel})
         Dim top = Field(Of TextBox)(form, "MANDATORY", ""), combo = Field(Of ComboBox)(form, "MANDATORY", "")
         Dim inGroup = Field(Of TextBox)(group, "MANDATORY", ""), untagged = Field(Of TextBox)(group, Nothing, "")
         Dim inPanel = Field(Of TextBox)(panel, "MANDATORY", "")
+        Dim untaggedTop = Field(Of TextBox)(form, Nothing, ""), inUntaggedPanel = Field(Of TextBox)(untaggedPanel, "MANDATORY", "")
 
         library.SetTextBoxBackColor(form, Color.Yellow)
 
         For Each ctrl As Control In {top, combo, inGroup, inPanel}
             Assert.Equal(Color.Yellow, ctrl.BackColor)
         Next
-        Assert.Equal(SystemColors.Window, untagged.BackColor)
+        For Each ctrl As Control In {untagged, untaggedTop, inUntaggedPanel}
+            Assert.Equal(SystemColors.Window, ctrl.BackColor)
+        Next
     End Sub
 
     <Fact>
