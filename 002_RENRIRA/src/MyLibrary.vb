@@ -87,9 +87,8 @@ Public Class MyLibrary
             str = Convert.ToBase64String(ms.ToArray())
 
         Catch ex As Exception
-            ' On failure the exception message is returned in place of the result, so callers get
-            ' a string either way.
-            str = ex.Message
+            ' On failure Nothing is returned, so callers can tell it from a result.
+            str = Nothing
         End Try
 
         Return str
@@ -118,7 +117,7 @@ Public Class MyLibrary
             Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
             str = encoding.GetString(ms.ToArray())
         Catch ex As Exception
-            str = ex.Message
+            str = Nothing
         End Try
 
         Return str
