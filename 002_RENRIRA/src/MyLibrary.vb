@@ -7,12 +7,12 @@ Public Class MyLibrary
     Public Sub SetTextBoxBackColor(ByVal Page As Windows.Forms.Control, ByVal clr As System.Drawing.Color)
         For Each Ctrl As Control In Page.Controls
             If TypeOf Ctrl Is TextBox Or TypeOf Ctrl Is ComboBox Then
-                If Ctrl.Tag IsNot Nothing AndAlso CType(Ctrl, Control).Tag.ToString = "MANDATORY" Then Ctrl.BackColor = clr
+                If Ctrl.Tag IsNot Nothing AndAlso Ctrl.Tag.ToString = "MANDATORY" Then Ctrl.BackColor = clr
             ElseIf TypeOf Ctrl Is GroupBox Then
                 For Each ctrlC As Control In Ctrl.Controls
                     If TypeOf ctrlC Is TextBox Or TypeOf ctrlC Is ComboBox Then
                         If ctrlC.Tag <> Nothing Then
-                            If CType(ctrlC, Control).Tag.ToString = "MANDATORY" Then ctrlC.BackColor = clr
+                            If ctrlC.Tag.ToString = "MANDATORY" Then ctrlC.BackColor = clr
                         End If
                     End If
                 Next
@@ -20,7 +20,7 @@ Public Class MyLibrary
                 If Ctrl.Controls.Count > 0 Then
                     ' Other containers are searched recursively only when they are tagged
                     ' MANDATORY themselves.
-                    If Ctrl.Tag IsNot Nothing AndAlso CType(Ctrl, Control).Tag.ToString = "MANDATORY" Then Me.SetTextBoxBackColor(Ctrl, clr)
+                    If Ctrl.Tag IsNot Nothing AndAlso Ctrl.Tag.ToString = "MANDATORY" Then Me.SetTextBoxBackColor(Ctrl, clr)
                 End If
             End If
         Next
