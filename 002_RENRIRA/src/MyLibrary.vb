@@ -133,14 +133,11 @@ Public Class MyLibrary
             oMsg.Subject = Subject
             oMsg.Body = sBody
             oMsg.To = Receiver
-            Dim Path As String = AttachmentPath
-            Dim Display As String = AttachmentName
             Dim Attachments As Microsoft.Office.Interop.Outlook.Attachments = oMsg.Attachments
             ' The third argument is the position of the attachment in the body, here one past the
             ' body text.
-            Dim Attachment As Microsoft.Office.Interop.Outlook.Attachment = Attachments.Add(Path, , sBody.Length + 1, Display)
+            Dim Attachment As Microsoft.Office.Interop.Outlook.Attachment = Attachments.Add(AttachmentPath, , sBody.Length + 1, AttachmentName)
             oMsg.Send()
-
 
             oApp = Nothing
             oMsg = Nothing
@@ -152,11 +149,7 @@ Public Class MyLibrary
             ' Any failure, including Outlook not being available, gets this one message, and the
             ' exception is discarded.
             MsgBox("Failed send email!", vbOKOnly, "Error")
-        Finally
-
         End Try
-
-
     End Sub
     ''' <summary>
     ''' Write a simple string to a text file
