@@ -114,8 +114,7 @@ Public Class MyLibrary
             sCS.Write(buffer, 0, buffer.Length)
             sCS.FlushFinalBlock()
 
-            Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-            str = encoding.GetString(ms.ToArray())
+            str = System.Text.Encoding.UTF8.GetString(ms.ToArray())
         Catch ex As Exception
             str = Nothing
         End Try
