@@ -33,7 +33,7 @@ namespace PridaDex
     {
         public static string GetRealFileName(string fileName)
         {
-            string folderName = NorteRenMisc.GetNorteRenDataFolder();
+            string folderName = GetNorteRenDataFolder();
 
             // The data folder ends with a backslash, so it can be joined directly; any folder part
             // of fileName is dropped.
@@ -64,7 +64,7 @@ namespace PridaDex
 
         public static string GetNorteRenCollectionsFolder()
         {
-            return NorteRenMisc.GetNorteRenDataFolder() + "Collections\\";
+            return GetNorteRenDataFolder() + "Collections\\";
         }
 
         public static string GetNorteRenForDelphiDataFolder()
