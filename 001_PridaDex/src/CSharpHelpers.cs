@@ -105,8 +105,7 @@ namespace PridaDex
             if (!File.Exists(fileName))
                 return; // No file yet, keep the data empty.
 
-            string[] lines = File.ReadAllLines(fileName);
-            foreach (string line in lines)
+            foreach (string line in File.ReadAllLines(fileName))
             {
                 // Get parameters.
                 string[] s = line.Split(new char[] { '<', '>' });
